@@ -14,8 +14,7 @@ Public Class clLog
     ''' </summary>
     Public Sub CreatNewLog()
         CloseLog()
-        ' hh is a 12-hour clock with no AM/PM marker.
-        mFileName = String.Format("rw{0:yyyyMMdd_hhmmss}.log", Now)
+        mFileName = String.Format("rw{0:yyyyMMdd_HHmmss}.log", Now)
         Dim fs As FileStream
         fs = File.Create(mPath & mFileName)
         fs.Close()
