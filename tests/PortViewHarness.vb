@@ -51,12 +51,12 @@ Public NotInheritable Class PortViewHarness
         Return True
     End Function
 
-    ''' <summary>The log file that clLog made, read after Close has flushed it.</summary>
     Public Sub AssertOutput(ByVal expected As String)
         WaitFor(Function() Output = expected)
         Assert.Equal(expected, Output)
     End Sub
 
+    ''' <summary>The log file that clLog made; LogText reads it after Close has flushed it.</summary>
     Public Function LogFile() As String
         Dim field As Func(Of String, String) = Function(name) CStr(GetType(clLog).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(ComPort.log))
         Return field("mPath").Replace("\", "/") & field("mFileName")
