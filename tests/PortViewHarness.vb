@@ -7,6 +7,7 @@ Public NotInheritable Class PortViewHarness
     Implements IDisposable
 
     Public Const Loopback As String = "/dev/ttyUSB9"
+    Public Const NonPublic As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
     Public ReadOnly Form As New Form With {.ClientSize = New Drawing.Size(800, 628)}
     Public ReadOnly ComPort As New clComPort(New IO.Ports.SerialPort())
     Public ReadOnly View As New clPortView(ComPort) With {.Dock = DockStyle.Fill}
@@ -26,7 +27,7 @@ Public NotInheritable Class PortViewHarness
 
     ''' <summary>Raises the control's Click as a mouse click does, hidden controls included.</summary>
     Public Sub Click(ByVal name As String)
-        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Find(Of Control)(name), New Object() {EventArgs.Empty})
+        GetType(Control).GetMethod("OnClick", NonPublic).Invoke(Find(Of Control)(name), New Object() {EventArgs.Empty})
     End Sub
 
     Public Sub Open(ByVal portName As String)
@@ -58,7 +59,7 @@ Public NotInheritable Class PortViewHarness
 
     ''' <summary>The log file that clLog made; LogText reads it after Close has flushed it.</summary>
     Public Function LogFile() As String
-        Dim field As Func(Of String, String) = Function(name) CStr(GetType(clLog).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(ComPort.log))
+        Dim field As Func(Of String, String) = Function(name) CStr(GetType(clLog).GetField(name, NonPublic).GetValue(ComPort.log))
         Return field("mPath").Replace("\", "/") & field("mFileName")
     End Function
 
@@ -68,7 +69,7 @@ Public NotInheritable Class PortViewHarness
 
     Private Sub CloseMessageBoxes(ByVal sender As Object, ByVal e As EventArgs)
         For Each box As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
-            Boxes.Add(CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
+            Boxes.Add(CStr(box.GetType().GetField("msgbox_text", NonPublic).GetValue(box)))
             box.Close()
         Next
     End Sub

@@ -5,14 +5,12 @@
 ''' </summary>
 Public Class PortViewTests
 
-    Private Shared ReadOnly NonPublic As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-
     <Fact>
     Public Sub Start_MainWindowHoldsPortViewWithPortNamesAndDefaults()
         Dim appType As Type = GetType(clPortView).Assembly.GetType("IOSerial.My.MyApplication")
         Dim app As Object = Activator.CreateInstance(appType, True)
-        appType.GetMethod("OnCreateMainForm", NonPublic).Invoke(app, Nothing)
-        Using main As Form = CType(appType.GetProperty("MainForm", NonPublic).GetValue(app), Form)
+        appType.GetMethod("OnCreateMainForm", PortViewHarness.NonPublic).Invoke(app, Nothing)
+        Using main As Form = CType(appType.GetProperty("MainForm", PortViewHarness.NonPublic).GetValue(app), Form)
             Dim view As clPortView = main.Controls.OfType(Of clPortView)().Single()
             Dim text As Func(Of String, String) = Function(name) view.Controls.Find(name, True)(0).Text
             Assert.Equal(DockStyle.Fill, view.Dock)
@@ -107,7 +105,7 @@ Public Class PortViewTests
             Dim refused As Func(Of Keys, Boolean) =
                 Function(key)
                     Dim e As New KeyEventArgs(key)
-                    GetType(Control).GetMethod("OnKeyDown", NonPublic).Invoke(txtSend, New Object() {e})
+                    GetType(Control).GetMethod("OnKeyDown", PortViewHarness.NonPublic).Invoke(txtSend, New Object() {e})
                     Return e.SuppressKeyPress
                 End Function
             Assert.Equal({True, True, False, False, False}, {Keys.G, Keys.OemSemicolon, Keys.A, Keys.D7, Keys.Back}.Select(refused))
@@ -192,7 +190,7 @@ Public Class PortViewTests
         Using h As New PortViewHarness()
             h.Open(PortViewHarness.Loopback)
             For Each key As Char In "A" & vbCr
-                GetType(Control).GetMethod("OnKeyPress", NonPublic).Invoke(h.Find(Of RichTextBox)("RichTextBox1"), New Object() {New KeyPressEventArgs(key)})
+                GetType(Control).GetMethod("OnKeyPress", PortViewHarness.NonPublic).Invoke(h.Find(Of RichTextBox)("RichTextBox1"), New Object() {New KeyPressEventArgs(key)})
             Next
             h.AssertOutput("A" & vbCr & vbLf)
         End Using
