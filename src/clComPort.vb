@@ -367,11 +367,13 @@ Public Class clComPort
                 Try
                     If CType(sender, SerialPort).BytesToRead > 0 Then
                         ReDim b(CType(sender, SerialPort).BytesToRead - 1)
-                        CType(sender, SerialPort).Read(b, 0, CType(sender, SerialPort).BytesToRead)
+                        i = CType(sender, SerialPort).Read(b, 0, b.Length)
                     End If
                 Catch
                     Debug.Print("-1")
                 End Try
+                ' Only the bytes read are taken: none when nothing was waiting or the read failed.
+                ReDim Preserve b(i - 1)
                 For i = 0 To b.Length - 1
                     ' Code page 1251 is single-byte, so each byte decodes to exactly one
                     ' character.
@@ -391,13 +393,13 @@ Public Class clComPort
             Dim i As Integer
             Try
                 If CType(sender, SerialPort).BytesToRead > 0 Then
-                    i = CType(sender, SerialPort).BytesToRead
                     ReDim bs(CType(sender, SerialPort).BytesToRead - 1)
-                    CType(sender, SerialPort).Read(bs, 0, CType(sender, SerialPort).BytesToRead)
+                    i = CType(sender, SerialPort).Read(bs, 0, bs.Length)
                 End If
             Catch
                 Debug.Print("-1")
             End Try
+            ReDim Preserve bs(i - 1)
             For Each b In bs
                 RaiseEvent ReceiveByte(b)
             Next

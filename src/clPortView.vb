@@ -98,10 +98,10 @@ Public Class clPortView
                 If CRC_NMEA.Checked Then
                     Dim Check As Integer = 0
                     Dim i As Integer = 0
-                    ' The XOR starts at index 1, so the first character (such as '$') is left out.
-                    ' "$00M" becomes "$00M*4D".
+                    ' The XOR takes each character's code page 1251 byte, as sent, from index 1 on, so
+                    ' the first character (such as '$') is left out. "$00M" becomes "$00M*4D".
                     For i = 1 To textsend.Length - 1
-                        Check = Check Xor System.Convert.ToByte(textsend(i))
+                        Check = Check Xor System.Text.Encoding.GetEncoding(1251).GetBytes(textsend(i))(0)
                     Next
                     textsend = textsend + "*"
                     textsend = textsend + Check.ToString("X2")
@@ -111,7 +111,7 @@ Public Class clPortView
             End If
 
             'Отображение в хексе
-            Dim str_hex As String = Nothing
+            Dim str_hex As String = ""
 
             For Each c As Char In textsend
                 str_hex += dtohc(Asc(c)) + " "
@@ -498,6 +498,8 @@ Public Class clPortView
     Private Sub comport_ReceiveByte(ByVal value As Byte) Handles comport.ReceiveByte
         ' f_ui marks a UI update in progress, and comclose waits until it is False before closing.
         f_ui = True
+        ' Every byte goes to the log, even when only-log suppresses the display.
+        comport.log.Write("0x" + dtohc(value) + ";")
         RichTextBox1.Invoke(New delegatUITextbyte(AddressOf UITextbyte), value)
         f_ui = False
     End Sub
@@ -631,7 +633,7 @@ Public Class clPortView
             End If
 
             'Отображение в хексе
-            Dim str_hex As String = Nothing
+            Dim str_hex As String = ""
 
             For Each c As Char In textsend
                 str_hex += dtohc(Asc(c)) + " "

@@ -62,14 +62,17 @@ Public Class ComPortTests
         AddHandler ComPort.ReceiveChar, Sub(value) chars.Enqueue(value)
         AddHandler ComPort.ReceiveComand, Sub(value) commands.Enqueue(value)
         AddHandler ComPort.ReceiveByte, Sub(value) bytes.Enqueue(value)
+        Dim nothingWaiting As Action = Sub() ComPort.Port_DataReceived(ComPort.Port, CType(Activator.CreateInstance(GetType(IO.Ports.SerialDataReceivedEventArgs), PortViewHarness.NonPublic, Nothing, New Object() {IO.Ports.SerialData.Chars}, Nothing), IO.Ports.SerialDataReceivedEventArgs))
         ComPort.Write("AB99", False, True)
         Assert.True(PortViewHarness.WaitFor(Function() chars.Count = 5))
+        nothingWaiting()
         Assert.Equal("AB99" & vbCr, String.Concat(chars))
         Assert.Empty(commands)
 
         ComPort.RecAsByte = True
         ComPort.Write("AB", False, False)
         Assert.True(PortViewHarness.WaitFor(Function() bytes.Count = 2))
+        nothingWaiting()
         Assert.Equal(New Byte() {&H41, &H42}, bytes)
         Assert.Equal(5, chars.Count)
     End Sub

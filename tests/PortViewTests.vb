@@ -72,6 +72,18 @@ Public Class PortViewTests
 
             h.Click("Upper")
             Assert.Equal(CharacterCasing.Normal, h.Find(Of TextBox)("txtSend").CharacterCasing)
+
+            h.Find(Of RichTextBox)("RichTextBox1").Text = ""
+            h.Click("Hex")
+            h.Find(Of TextBox)("txtSend").Text = "$Дж"
+            h.Click("btnSend")
+            h.AssertOutput("->" & vbTab & "$Дж*22" & vbCrLf & "<-" & vbTab & "$Дж*22")
+
+            h.Find(Of RichTextBox)("RichTextBox1").Text = ""
+            h.Click("CheckSum")
+            h.Find(Of TextBox)("txtSend").Text = ""
+            h.Click("btnSend")
+            Assert.Equal("->" & vbTab & vbCrLf & "<-" & vbTab, h.Output)
             h.Click("btnClose")
             Assert.Contains("->" & vbTab & sent, h.LogText())
         End Using
@@ -124,6 +136,16 @@ Public Class PortViewTests
             txtSend.Text = "31;"
             h.Click("btnSend")
             h.AssertOutput("->" & vbTab & "0x31;0x7E;0x94;" & vbCrLf & "<-" & vbTab & "1~" & ChrW(&H201D))
+
+            h.Find(Of RichTextBox)("RichTextBox1").Text = ""
+            h.Click("chASC")
+            h.Click("chOnlyLog")
+            txtSend.Text = "32;"
+            h.Click("btnSend")
+            PortViewHarness.WaitFor(Function() False, 500)
+            Assert.Equal("->" & vbTab & "0x32;0x3E;0x95;" & vbCrLf, h.Output)
+            h.Click("btnClose")
+            Assert.Equal(2, Text.RegularExpressions.Regex.Matches(h.LogText(), "0x32;0x3E;0x95;").Count)
         End Using
     End Sub
 
@@ -202,6 +224,12 @@ Public Class PortViewTests
             h.Open(PortViewHarness.Loopback)
             h.Click("Button1")
             Assert.Matches("^->\t\$00MD1\r\n<-\t->\t\$00MD1\n \(\d+\)$", h.Output)
+
+            h.Find(Of RichTextBox)("RichTextBox1").Text = ""
+            h.Click("CheckSum")
+            h.Find(Of TextBox)("txtSend").Text = ""
+            h.Click("Button1")
+            Assert.StartsWith("->" & vbTab & vbCrLf & "<-" & vbTab & "->" & vbTab, h.Output)
         End Using
     End Sub
 
