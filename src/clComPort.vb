@@ -133,7 +133,7 @@ Public Class clComPort
                     log.WriteLine("<-" & vbTab)
                     Port.DiscardOutBuffer()
                     Port.DiscardInBuffer()
-                    If SendVbCR Then Send = Send & ControlChars.Cr
+                    If SendVbCR And ICount = Count Then Send = Send & ControlChars.Cr
                     Port.Write(Send)
                     Do While Port.BytesToWrite > 0
                     Loop
@@ -214,7 +214,7 @@ Public Class clComPort
                 If Port.IsOpen Then
                     Port.DiscardOutBuffer()
                     Port.DiscardInBuffer()
-                    If SendVbCR Then Send = Send & ControlChars.Cr
+                    If SendVbCR And ICount = Count Then Send = Send & ControlChars.Cr
                     Threading.Thread.Sleep(PreviusDelay)
                     Port.Write(Send)
                     Do While Port.BytesToWrite > 0

@@ -13,6 +13,10 @@ Public Class clPortView
     Dim f_ui As Boolean = False
     Dim START As DateTime
     Dim fval As frmValue = Nothing
+    ''' <summary>
+    ''' txtSend's length after its last change, so that txtSend_TextChanged sees a deletion.
+    ''' </summary>
+    Dim len_txtSend As Integer = 0
 
     Private WithEvents comport As clComPort
 
@@ -442,7 +446,7 @@ Public Class clPortView
             If comport.Port.IsOpen = True Then str_btnClose = "Open"
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -599,9 +603,9 @@ Public Class clPortView
                 Dim cBt As Integer = 2
 
                 ' Looks only at the last two characters. When both are hex digits, a ';' is
-                ' appended, so typing "0A1B" becomes "0A;1B;". Setting Text raises this handler
-                ' again, but then the last two characters are a digit and ';', so nothing more is
-                ' appended.
+                ' appended as the text grows, so typing "0A1B" becomes "0A;1B;", and Backspace can
+                ' remove a separator. Setting Text raises this handler again, but then the last two
+                ' characters are a digit and ';', so nothing more is appended.
                 For i As Integer = txtSend.Text.Length - 1 To 0 Step -1
                     If txtSend.Text.Substring(i, 1) <> ";" Then
                         cClk = cClk + 1
@@ -613,7 +617,7 @@ Public Class clPortView
                     End If
                 Next
 
-                If cClk = 2 Then
+                If cClk = 2 And txtSend.TextLength > len_txtSend Then
                     txtSend.Text = txtSend.Text + ";"
                 End If
 
@@ -621,6 +625,7 @@ Public Class clPortView
                 txtSend.ScrollToCaret()
             End If
         End If
+        len_txtSend = txtSend.TextLength
     End Sub
 
     Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click

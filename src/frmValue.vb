@@ -27,4 +27,9 @@ Public Class frmValue
         ' the update is skipped until the window handle exists.
         If Me.IsHandleCreated Then Me.BeginInvoke(New delegat_refresh(AddressOf uirefres), New Object() {value})
     End Sub
+
+    ' A closed window lets go of the port's event, so the port does not keep it alive.
+    Private Sub frmValue_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        comport = Nothing
+    End Sub
 End Class
