@@ -324,7 +324,7 @@ Public Class clPortView
 
 #End Region
 
-    Private Sub Upper_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Upper.Click
+    Private Sub Upper_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Upper.Click
         If Upper.Checked Then
             txtSend.CharacterCasing = CharacterCasing.Upper
         Else
@@ -332,7 +332,7 @@ Public Class clPortView
         End If
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClear.Click
+    Private Sub btnClear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClear.Click
         RichTextBox1.Text = ""
     End Sub
 
@@ -628,7 +628,7 @@ Public Class clPortView
         len_txtSend = txtSend.TextLength
     End Sub
 
-    Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 
         If chkBin.Checked = False Then
             Dim textsend As String = txtSend.Text
@@ -1140,7 +1140,7 @@ Public Class clPortView
         End If
     End Sub
 
-    Private Sub CheckBox1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RTS.CheckedChanged
+    Private Sub RTS_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RTS.CheckedChanged
         If comport IsNot Nothing Then
             comport.Port.RtsEnable = RTS.Checked
         End If
