@@ -119,10 +119,8 @@ Public Class clComPort
     ''' </summary>
     Public Function SendRec(ByRef Rec As String, ByVal Send As String, ByRef TimeOut As Integer, ByVal CheckSum As Boolean, ByVal Count As Integer, ByVal SendVbCR As Boolean, ByVal ParamArray Contain() As String) As Boolean
         EnableEventReceived = False
-        Dim ok As Boolean
         If Port Is Nothing = False AndAlso Port.IsOpen Then
             Dim ICount As Integer = Count
-            ok = False
             Dim DT As DateTime = Now
             ' The checksum is added once, before the retry loop.
             If CheckSum Then Send = AddCRC(Send)
@@ -204,10 +202,8 @@ Public Class clComPort
     ''' </summary>
     Public Function SendRec(ByRef Rec As String, ByVal Send As String, ByRef TimeOut As Integer, ByVal CheckSum As Boolean, ByVal Count As Integer, ByVal SendVbCR As Boolean, ByVal RemoveCS As Boolean, ByVal PreviusDelay As Integer, ByVal ParamArray Contain() As String) As Boolean
         EnableEventReceived = False
-        Dim ok As Boolean
         If Port Is Nothing = False AndAlso Port.IsOpen Then
             Dim ICount As Integer = Count
-            ok = False
             Dim DT As DateTime = Now
             If CheckSum Then Send = AddCRC(Send)
             Do While ICount > 0
@@ -294,10 +290,8 @@ Public Class clComPort
     Public Function SendRec(ByRef Rec() As Byte, ByVal Send() As Byte, ByRef TimeOut As Integer, ByVal Count As Integer, ByVal PreviusDelay As Integer) As Boolean
         EnableEventReceived = False
         Dim rarray As New ArrayList
-        Dim ok As Boolean
         If Port Is Nothing = False AndAlso Port.IsOpen Then
             Dim ICount As Integer = Count
-            ok = False
             Dim DT As DateTime = Now
 
             ' The CRC is appended low byte first. ReDim Preserve makes a new array, so the

@@ -30,7 +30,6 @@ Public Class clPortView
         ' Обязательный вызов для конструктора.
         InitializeComponent()
 
-        ' Must be set before the checks below, which read comport.Port.
         comport = _comport
 
         ' Добавление списка порттов в ComBox
@@ -43,14 +42,6 @@ Public Class clPortView
         StopBits.SelectedIndex = 1
 
         Handshake.Items.AddRange([Enum].GetNames(GetType(IO.Ports.Handshake)))
-
-        'Текст кнопки
-        Dim str_btnClose As String = "Close"
-
-        If Not comport.Port Is Nothing Then
-            If comport.Port.IsOpen = True Then str_btnClose = "Open"
-
-        End If
 
         txtSend.CharacterCasing = CharacterCasing.Upper
 
@@ -439,11 +430,6 @@ Public Class clPortView
             btnOpen.Enabled = False
             btnClose.Enabled = True
             btnSend.Enabled = True
-
-            'Текст кнопки
-            Dim str_btnClose As String = "Close"
-
-            If comport.Port.IsOpen = True Then str_btnClose = "Open"
 
         Catch ex As Exception
             MessageBox.Show(ex.Message)
@@ -906,7 +892,6 @@ Public Class clPortView
 
         While (comport.Port.BytesToWrite > 0)
         End While
-        Dim start_timer As DateTime = Now
         ' The echo of the eight bytes is drained after 10 ms, so it is not read later as reply
         ' data.
         System.Threading.Thread.Sleep(10)
