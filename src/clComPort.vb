@@ -42,8 +42,7 @@ Public Class clComPort
                     crc = True
                     ' The caller's string is trimmed only when the checksum matches.
                     If RemoveCS Then
-                        Dim i As Integer = val.Length
-                        val = val.Remove(i - 2, 2)
+                        val = val.Remove(val.Length - 2, 2)
                     End If
                 End If
             End If
@@ -353,7 +352,6 @@ Public Class clComPort
         If bRecAsByte = False Then
             Dim i As Integer
             Dim b(0) As Byte
-            b(0) = 2
             Dim mEnc As System.Text.Encoding = System.Text.Encoding.GetEncoding(1251)
             Dim sD As String
             Dim mC As Char

@@ -15,10 +15,7 @@ Public Class clLog
     Public Sub CreatNewLog()
         CloseLog()
         mFileName = String.Format("rw{0:yyyyMMdd_HHmmss}.log", Now)
-        Dim fs As FileStream
-        fs = File.Create(mPath & mFileName)
-        fs.Close()
-        fs = Nothing
+        File.Create(mPath & mFileName).Close()
         mSW = New StreamWriter(mPath & mFileName, True, Text.Encoding.GetEncoding(1251))
 
     End Sub

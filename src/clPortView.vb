@@ -206,7 +206,7 @@ Public Class clPortView
                         Dim crc16 As Byte()
                         ' BitConverter gives little-endian bytes on Windows, so the low CRC byte
                         ' is appended first and the high byte second.
-                        crc16 = BitConverter.GetBytes(CInt(Me.crc16(CType(alData.ToArray(GetType(Byte)), Byte()))))
+                        crc16 = BitConverter.GetBytes(Me.crc16(CType(alData.ToArray(GetType(Byte)), Byte())))
                         alData.Add(crc16(0))
                         alData.Add(crc16(1))
                     End If
@@ -444,11 +444,7 @@ Public Class clPortView
             Dim s As String
 
             'Символ в HEX
-            Dim str_hex As String = Nothing
-            str_hex = str_hex + dtohc(Asc(val)) + " "
-
-            'Символ
-            If str_hex.Length > 0 Then str_hex = str_hex.Remove(str_hex.Length - 1, 1)
+            Dim str_hex As String = dtohc(Asc(val))
 
             ' In hex mode every received character gets its own line with its code. Otherwise it
             ' is appended as is.
@@ -692,7 +688,7 @@ Public Class clPortView
                     End If
                     If CRC16_RB.Checked Then
                         Dim crc16 As Byte()
-                        crc16 = BitConverter.GetBytes(CInt(Me.crc16(CType(alData.ToArray(GetType(Byte)), Byte()))))
+                        crc16 = BitConverter.GetBytes(Me.crc16(CType(alData.ToArray(GetType(Byte)), Byte())))
                         alData.Add(crc16(0))
                         alData.Add(crc16(1))
                     End If
@@ -776,17 +772,17 @@ Public Class clPortView
                     If (int_T And &H8000) = &H8000 Then
                         int_T = int_T Xor &HFFFF
                         int_T += 1
-                        Temper = -((int_T And CType(&H7F0, Integer)) >> 4)
-                        Temper -= (int_T And CType(&HF, Integer)) * 0.0625
+                        Temper = -((int_T And &H7F0) >> 4)
+                        Temper -= (int_T And &HF) * 0.0625
                     Else
                         ' Bits 4 to 10 are whole degrees and bits 0 to 3 are sixteenths of a
                         ' degree. Example: REC(1)=0x01 and REC(0)=0x91 give 0x0191, so 25 + 1 ×
                         ' 0.0625 = 25.0625.
-                        Temper = (int_T And CType(&H7F0, Integer)) >> 4
-                        Temper += (int_T And CType(&HF, Integer)) * 0.0625
+                        Temper = (int_T And &H7F0) >> 4
+                        Temper += (int_T And &HF) * 0.0625
                     End If
 
-                    MessageBox.Show("t=" + Math.Round(CType(Temper, Double), 1).ToString)
+                    MessageBox.Show("t=" + Math.Round(Temper, 1).ToString)
 
                     'ID устройства
                     Dim ID As Long = 0
@@ -1017,8 +1013,7 @@ Public Class clPortView
 
 
         While comport.Port.BytesToRead < str.Length
-            If Now.Subtract(start_timer).TotalMilliseconds >= 100 _
-                Then
+            If Now.Subtract(start_timer).TotalMilliseconds >= 100 Then
                 comport.EnableEventReceived = True
                 ' 2 means no echo arrived within 100 ms. 1 means the line stayed high and 0 that
                 ' it was pulled low.
