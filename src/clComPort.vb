@@ -139,46 +139,44 @@ Public Class clComPort
                     ' Each attempt gets its own full TimeOut window, measured from the end of
                     ' sending.
                     Do While Now.Subtract(DT).TotalMilliseconds < TimeOut
-                        If Port.BytesToRead Then
-                            If Port.BytesToRead > 0 Then
-                                Dim c As Integer = Port.ReadChar
-                                Dim cc As Char = ChrW(c)
-                                log.Write(cc)
-                                ' A carriage return ends a line. Lines of two characters or fewer
-                                ' are ignored, because they cannot hold a checksum.
-                                If cc = ControlChars.Cr Then
-                                    If Rec.Length > 2 Then
-                                        If CheckSum Then
-                                            If CheckCRC(Rec) Then
-                                                ' A match is a substring test on the line with its
-                                                ' checksum still attached.
-                                                For Each str As String In Contain
-                                                    If Rec.Contains(str) Then
-                                                        TimeOut = Now.Subtract(DT).TotalMilliseconds
-                                                        Return True
-                                                    End If
-                                                Next
-                                            End If
-                                        Else
+                        If Port.BytesToRead > 0 Then
+                            Dim c As Integer = Port.ReadChar
+                            Dim cc As Char = ChrW(c)
+                            log.Write(cc)
+                            ' A carriage return ends a line. Lines of two characters or fewer
+                            ' are ignored, because they cannot hold a checksum.
+                            If cc = ControlChars.Cr Then
+                                If Rec.Length > 2 Then
+                                    If CheckSum Then
+                                        If CheckCRC(Rec) Then
+                                            ' A match is a substring test on the line with its
+                                            ' checksum still attached.
                                             For Each str As String In Contain
                                                 If Rec.Contains(str) Then
                                                     TimeOut = Now.Subtract(DT).TotalMilliseconds
                                                     Return True
                                                 End If
                                             Next
-                                            ' A known error answer ends this attempt's wait early,
-                                            ' and the attempt counts as failed.
-                                            For Each str As String In ErrorAnswers
-                                                If Rec.Contains(str) Then Exit Do
-                                            Next
                                         End If
                                     Else
-                                        log.WriteLine("error rec")
-                                        Debug.Print("else")
+                                        For Each str As String In Contain
+                                            If Rec.Contains(str) Then
+                                                TimeOut = Now.Subtract(DT).TotalMilliseconds
+                                                Return True
+                                            End If
+                                        Next
+                                        ' A known error answer ends this attempt's wait early,
+                                        ' and the attempt counts as failed.
+                                        For Each str As String In ErrorAnswers
+                                            If Rec.Contains(str) Then Exit Do
+                                        Next
                                     End If
                                 Else
-                                    Rec = Rec & cc
+                                    log.WriteLine("error rec")
+                                    Debug.Print("else")
                                 End If
+                            Else
+                                Rec = Rec & cc
                             End If
                         End If
                     Loop
@@ -217,32 +215,30 @@ Public Class clComPort
                     DT = Now
                     Rec = ""
                     Do While Now.Subtract(DT).TotalMilliseconds < TimeOut
-                        If Port.BytesToRead Then
-                            If Port.BytesToRead > 0 Then
-                                Dim c As Integer = Port.ReadChar
-                                Dim cc As Char = ChrW(c)
-                                If cc = ControlChars.Cr Then
-                                    If Rec.Length > 2 Then
-                                        If CheckSum Then
-                                            If CheckCRC(Rec, RemoveCS) Then
-                                                For Each str As String In Contain
-                                                    If Rec.Contains(str) Then Return True
-                                                Next
-                                            End If
-                                        Else
+                        If Port.BytesToRead > 0 Then
+                            Dim c As Integer = Port.ReadChar
+                            Dim cc As Char = ChrW(c)
+                            If cc = ControlChars.Cr Then
+                                If Rec.Length > 2 Then
+                                    If CheckSum Then
+                                        If CheckCRC(Rec, RemoveCS) Then
                                             For Each str As String In Contain
                                                 If Rec.Contains(str) Then Return True
                                             Next
-                                            For Each str As String In ErrorAnswers
-                                                If Rec.Contains(str) Then Exit Do
-                                            Next
                                         End If
                                     Else
-                                        Debug.Write("else")
+                                        For Each str As String In Contain
+                                            If Rec.Contains(str) Then Return True
+                                        Next
+                                        For Each str As String In ErrorAnswers
+                                            If Rec.Contains(str) Then Exit Do
+                                        Next
                                     End If
                                 Else
-                                    Rec = Rec & cc
+                                    Debug.Write("else")
                                 End If
+                            Else
+                                Rec = Rec & cc
                             End If
                         End If
                     Loop
@@ -312,20 +308,18 @@ Public Class clComPort
                     DT = Now
                     rarray.Clear()
                     Do While Now.Subtract(DT).TotalMilliseconds < TimeOut
-                        If Port.BytesToRead Then
-                            If Port.BytesToRead > 0 Then
-                                Dim b As Byte = Port.ReadByte
-                                rarray.Add(b)
-                                If rarray.Count > 3 Then
-                                    ' The third byte is a data count, and the frame is address,
-                                    ' function, count, data and two CRC bytes. A count of 4 ends
-                                    ' the read at 9 bytes.
-                                    If rarray.Count = rarray(2) + 5 Then
-                                        Rec = rarray.ToArray(GetType(Byte))
-                                        ' The first complete frame decides the result, and a bad
-                                        ' CRC is not retried.
-                                        Return check_crc16(Rec)
-                                    End If
+                        If Port.BytesToRead > 0 Then
+                            Dim b As Byte = Port.ReadByte
+                            rarray.Add(b)
+                            If rarray.Count > 3 Then
+                                ' The third byte is a data count, and the frame is address,
+                                ' function, count, data and two CRC bytes. A count of 4 ends
+                                ' the read at 9 bytes.
+                                If rarray.Count = rarray(2) + 5 Then
+                                    Rec = rarray.ToArray(GetType(Byte))
+                                    ' The first complete frame decides the result, and a bad
+                                    ' CRC is not retried.
+                                    Return check_crc16(Rec)
                                 End If
                             End If
                         End If
